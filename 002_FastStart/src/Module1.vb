@@ -60,10 +60,10 @@ Module Module1
             ElseIf opt.ToLower = "/update" Then
                 'アップデート処理
                 Console.WriteLine("ネイティブイメージキャッシュを更新中です...")
-                ' The update is always run with the generator in the v2.0.50727 folder, whatever
-                ' runtime this tool runs on.
+                ' The update is always run with the generator in the v2.0.50727 folder under
+                ' windir, whatever runtime this tool runs on.
                 If CLRQuery(myCLRPath) <> "2.0" Then
-                    myCLRPath = "C:\WINDOWS\Microsoft.NET\Framework\v2.0.50727\"
+                    myCLRPath = Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v2.0.50727\"
                 End If
                 Ngen_update(myCLRPath)
             Else
