@@ -64,7 +64,8 @@ Module Ngen
     ''' Removes every entry whose path or simple name is the one given.
     ''' </summary>
     Private Sub Delete(ByVal entries As List(Of String()), ByVal stTarget As String)
-        Dim gone As List(Of String()) = entries.FindAll(Function(e) SamePath(e(0), Path.GetFullPath(stTarget)) Or _
+        Dim stFullPath As String = Path.GetFullPath(stTarget)
+        Dim gone As List(Of String()) = entries.FindAll(Function(e) SamePath(e(0), stFullPath) Or _
                                                             String.Equals(e(1).Split(","c)(0), stTarget, StringComparison.OrdinalIgnoreCase))
 
         If gone.Count = 0 Then
