@@ -113,11 +113,12 @@ Module Ngen
                 Console.WriteLine("Removed (the file is gone): " & entry(1))
                 bChanged = True
             ElseIf File.GetLastWriteTimeUtc(entry(0)).Ticks.ToString <> entry(2) Then
-                entries.Remove(entry)
                 Try
-                    entries.Add(Record(entry(0)))
-                    Console.WriteLine("Compiled again: " & entries(entries.Count - 1)(1))
+                    Dim renewed() As String = Record(entry(0))
+                    entries(entries.IndexOf(entry)) = renewed
+                    Console.WriteLine("Compiled again: " & renewed(1))
                 Catch ex As Exception
+                    entries.Remove(entry)
                     Console.WriteLine("Removed (no longer an assembly): " & entry(1))
                 End Try
                 bChanged = True
