@@ -83,6 +83,20 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ColumnsBeyondTheColumnModesCompareAsText()
+        Dim nine As New ListViewItem({"a", "9", "9"})
+        Dim ten As New ListViewItem({"a", "10", "10"})
+
+        Using f As Form1 = ShowForm1(2)
+            Dim sorter As ListViewItemComparer = DirectCast(f.ListView1.ListViewItemSorter, ListViewItemComparer)
+            sorter.Column = 1
+            Assert.True(sorter.Compare(nine, ten) < 0)
+            sorter.Column = 2
+            Assert.True(sorter.Compare(nine, ten) > 0)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChangeSwitchesToEachFrameworksOwnCacheAndIsRestoredAtTheNextStart()
         Call New clsNgen(FrameworkPath("v2.0.50727"), "").NgenInstall(CopyAssembly("FastStart.exe"))
 

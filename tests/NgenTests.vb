@@ -33,6 +33,29 @@ Public Class NgenTests
         Assert.Equal("", LogText())
     End Sub
 
+    <Fact>
+    Public Sub SystemAssemblyIsNotInstalledFromItsFullPath()
+        Dim installed As Boolean = True
+        Dim mscorlib As String = Path.Combine(TempDir(), "mscorlib.dll")
+        File.Copy(GetType(Object).Assembly.Location, mscorlib)
+
+        WithDialogs(Sub() installed = New clsNgen(FrameworkPath("v2.0.50727"), "").NgenInstall(mscorlib))
+        Assert.False(installed)
+        Assert.Equal({"mscorlib"}, Listed(FrameworkPath("v2.0.50727")))
+        Assert.Equal("", LogText())
+    End Sub
+
+    <Fact>
+    Public Sub OutputWithoutTheBannerLeavesTheVersionUnread()
+        Dim dir As String = TempDir()
+        File.WriteAllText(Path.Combine(dir, "ngen.exe"), "#!/bin/sh" & vbLf & "printf 'The system cannot find the path specified.\r\n'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(dir, "ngen.exe")).WaitForExit()
+
+        Dim ngen As New clsNgen(dir & "/", "")
+        Assert.Equal(0, ngen.NgenGetIntVersion)
+        Assert.Equal("", ngen.NgenGetStrVersion)
+    End Sub
+
     <Theory>
     <InlineData("v1.1.4322")>
     <InlineData("v2.0.50727")>

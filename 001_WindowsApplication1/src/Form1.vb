@@ -20,8 +20,8 @@ Public Class Form1
 
     Private NGenPath As String = ""
     ''' <summary>
-    ''' Every entry must end with a comma, because lookups search for the file name followed by a
-    ''' comma to match whole entries.
+    ''' Every entry must end with a comma, because lookups search for the file name between commas
+    ''' to match whole entries.
     ''' </summary>
     Private NgenSystemFiles As String = "CustomMarshalers,mscorlib,System.Design,System,System.Drawing.Design,System.Drawing,System.Windows.Forms,System.Xml,System.Data,"
     Private NgenVBSystemFiles As String = "Microsoft.VSDesigner.Mobile,Microsoft.VSDesigner,Microsoft.CompactFramework.Design,Microsoft.CompactFramework.Design.PocketPC,Microsoft.CompactFramework.Design.SmartPhone,Microsoft.CompactFramework.Design.WindowsCE,Microsoft.VisualStudio,Microsoft.VisualC,Microsoft.VisualBasic,Microsoft.VisualBasic,Microsoft.VisualC,Microsoft.VisualStudio,Microsoft.VisualStudio.Design,Microsoft.VisualStudio.Designer.Interfaces,Microsoft.VisualStudio.EnterpriseTools,Microsoft.VisualStudio.EnterpriseTools.Shell,Microsoft.VisualStudio.Modeling,Microsoft.VisualStudio.Modeling.Diagrams,Microsoft.VisualStudio.Modeling.Diagrams.GraphObject,Microsoft.VisualStudio.Modeling.ArtifactMapper,Microsoft.VisualStudio.Modeling.ArtifactMapper.VSHost,Microsoft.VisualStudio.Configuration,Microsoft.VisualStudio.EnterpriseTools.TypeSystem,Microsoft.VisualStudio.EnterpriseTools.ClassDesigner,Microsoft.VisualStudio.Shell,Microsoft.VisualStudio.Shell.Design,Microsoft.VisualStudio.Shell.Interop.8.0,Microsoft.VisualStudio.CommonIDE,Microsoft.VisualStudio.OLE.Interop,Microsoft.VisualStudio.VirtualTreeGrid,Microsoft.VisualStudio.Windows.Forms,Microsoft.VisualStudio.Editors,"
@@ -34,7 +34,10 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         '多重起動
-        Call PrevInstance()
+        If PrevInstance() = True Then
+            Me.Close()
+            Exit Sub
+        End If
 
         '言語設定
         Call SetLanguage()
@@ -153,9 +156,9 @@ Public Class Form1
         For i = 0 To UBound(NgenInfo)
             ' Image index 0 marks framework images and 1 marks the second list. Other assemblies
             ' get no icon.
-            If NgenSystemFiles.IndexOf(CStr(NgenInfo(i).FileName & ",")) >= 0 Then
+            If ("," & NgenSystemFiles).IndexOf(CStr("," & NgenInfo(i).FileName & ",")) >= 0 Then
                 ListView1.Items.Add(NgenInfo(i).FileName, 0)
-            ElseIf NgenVBSystemFiles.IndexOf(CStr(NgenInfo(i).FileName & ",")) >= 0 Then
+            ElseIf ("," & NgenVBSystemFiles).IndexOf(CStr("," & NgenInfo(i).FileName & ",")) >= 0 Then
                 ListView1.Items.Add(NgenInfo(i).FileName, 1)
             Else
                 ListView1.Items.Add(NgenInfo(i).FileName)
@@ -483,15 +486,15 @@ Public Class Form1
         Dim CheckTarget As String
         Dim FoundPos As Integer
         CheckTarget = ListView1.Items(e.Index).Text
-        ' The name is searched without a trailing comma here, unlike AddListView, so any name
-        ' found anywhere inside either list is forced back to unchecked. Blocking the check keeps
-        ' these entries out of the check-box uninstall path.
-        FoundPos = CInt(Me.NgenSystemFiles.IndexOf(CheckTarget))
+        ' The name is searched between commas, as in AddListView, so only a whole entry of either
+        ' list is forced back to unchecked. Blocking the check keeps these entries out of the
+        ' check-box uninstall path.
+        FoundPos = CInt(("," & Me.NgenSystemFiles).IndexOf("," & CheckTarget & ","))
         If FoundPos >= 0 Then
             e.NewValue = CheckState.Unchecked
             Exit Sub
         End If
-        FoundPos = CInt(Me.NgenVBSystemFiles.IndexOf(CheckTarget))
+        FoundPos = CInt(("," & Me.NgenVBSystemFiles).IndexOf("," & CheckTarget & ","))
         If FoundPos >= 0 Then
             e.NewValue = CheckState.Unchecked
             Exit Sub

@@ -91,20 +91,21 @@ Public Class ListViewItemComparer
         Dim result As Integer = 0
         Dim itemx As System.Windows.Forms.ListViewItem = CType(x, System.Windows.Forms.ListViewItem)
         Dim itemy As System.Windows.Forms.ListViewItem = CType(y, System.Windows.Forms.ListViewItem)
+        Dim mode As ComparerMode = Me._mode
 
         '指定されたカラムで比較するようにする
         If Me._columnModes IsNot Nothing AndAlso Me._columnModes.Length > Me._column Then
-            Me._mode = Me._columnModes(Me._column)
+            mode = Me._columnModes(Me._column)
         End If
 
         ' If either text fails to parse, the comparison falls back to a string comparison.
         Try
-            Select Case Me._mode
+            Select Case mode
                 Case ComparerMode.String
                     result = String.Compare(itemx.SubItems(Me._column).Text, itemy.SubItems(Me._column).Text)
                 Case ComparerMode.Integer
                     '整数に変換できる場合は、整数で比較する
-                    result = Integer.Parse(itemx.SubItems(Me._column).Text) - Integer.Parse(itemy.SubItems(Me._column).Text)
+                    result = Integer.Parse(itemx.SubItems(Me._column).Text).CompareTo(Integer.Parse(itemy.SubItems(Me._column).Text))
                 Case ComparerMode.DateTime
                     '日付に変換できる場合は、日付で比較する
                     result = Date.Compare(Date.Parse(itemx.SubItems(Me._column).Text), Date.Parse(itemy.SubItems(Me._column).Text))

@@ -5,8 +5,8 @@
 Public Class clsNgen
 
     ''' <summary>
-    ''' Comma-separated assembly names that NgenInstall and NgenUninstall refuse. The match is
-    ''' IndexOf on the whole string, so any argument that occurs inside it is refused.
+    ''' Comma-separated assembly names that NgenInstall and NgenUninstall refuse. A name is refused
+    ''' only when it is a whole entry, looked up between commas.
     ''' </summary>
     Private NgenSystemFiles As String = "CustomMarshalers,mscorlib,System.Design,System," & _
                                                 "System.Drawing.Design,System.Drawing,System.Windows.Forms,System.Xml,System.Data,"
@@ -75,8 +75,10 @@ Public Class clsNgen
         Select Case Command
             Case "add"
                 If System.IO.File.Exists(ApplicationPath) Then
-                    ' When the file does not exist, no arguments are set and ngen runs bare.
                     dInfo.Arguments = """" & ApplicationPath & """"
+                Else
+                    ' When the file does not exist, ngen is not run and the output is empty.
+                    Return ""
                 End If
             Case "delete"
                 dInfo.Arguments = "/delete """ & ApplicationPath & """"
@@ -93,6 +95,7 @@ Public Class clsNgen
         ' pipe.
         sResult = dProcess.StandardOutput.ReadToEnd
         dProcess.WaitForExit()
+        dProcess.Close()
 
         Return sResult
     End Function
@@ -174,6 +177,8 @@ Public Class clsNgen
                     Exit For
                 End If
             Next
+            ' Without the banner the version stays unread.
+            If stHead Is Nothing Then Exit Sub
 
             stHead = stHead.Substring(51, stHead.Length - 51)
 
@@ -192,7 +197,8 @@ Public Class clsNgen
 
         ' Any existing image is deleted first so the add below regenerates it. A DEL line is
         ' logged only when ngen did not report the assembly as missing.
-        If NgenSystemFiles.IndexOf(ApplicationPath) = -1 And NgenVBSystemFiles.IndexOf(ApplicationPath) = -1 Then
+        Dim stName As String = "," & System.IO.Path.GetFileNameWithoutExtension(ApplicationPath) & ","
+        If ("," & NgenSystemFiles).IndexOf(stName) = -1 And ("," & NgenVBSystemFiles).IndexOf(stName) = -1 Then
             '対象プログラムの削除
             ReturnStr = CallNgen("delete", ApplicationPath)
 
@@ -329,7 +335,7 @@ Public Class clsNgen
 
         NgenUninstall = False
 
-        If NgenSystemFiles.IndexOf(ApplicationPath) = -1 And NgenVBSystemFiles.IndexOf(ApplicationPath) = -1 Then
+        If ("," & NgenSystemFiles).IndexOf("," & ApplicationPath & ",") = -1 And ("," & NgenVBSystemFiles).IndexOf("," & ApplicationPath & ",") = -1 Then
             ReturnStr = CallNgen("delete", ApplicationPath)
             If ReturnStr.IndexOf("No matched entries in the cache.") <> -1 Then
                 MsgBox(ShareMod.oLang.GetMessage(17), 64, ".NET R-Tune")
