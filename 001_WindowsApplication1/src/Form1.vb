@@ -61,10 +61,10 @@ Public Class Form1
         Call InitializeToolBar1()
 
         'Ngenが存在しない場合は、メニューを選択できなくする
-        If File.Exists(CStr(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v1.1.4322\ngen.exe")) = False Then
+        If File.Exists(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v1.1.4322\ngen.exe") = False Then
             Me.Menuv11.Enabled = False
         End If
-        If File.Exists(CStr(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v2.0.50727\ngen.exe")) = False Then
+        If File.Exists(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v2.0.50727\ngen.exe") = False Then
             Me.Menuv20.Enabled = False
         End If
 
@@ -156,9 +156,9 @@ Public Class Form1
         For i = 0 To UBound(NgenInfo)
             ' Image index 0 marks framework images and 1 marks the second list. Other assemblies
             ' get no icon.
-            If ("," & NgenSystemFiles).IndexOf(CStr("," & NgenInfo(i).FileName & ",")) >= 0 Then
+            If ("," & NgenSystemFiles).IndexOf("," & NgenInfo(i).FileName & ",") >= 0 Then
                 ListView1.Items.Add(NgenInfo(i).FileName, 0)
-            ElseIf ("," & NgenVBSystemFiles).IndexOf(CStr("," & NgenInfo(i).FileName & ",")) >= 0 Then
+            ElseIf ("," & NgenVBSystemFiles).IndexOf("," & NgenInfo(i).FileName & ",") >= 0 Then
                 ListView1.Items.Add(NgenInfo(i).FileName, 1)
             Else
                 ListView1.Items.Add(NgenInfo(i).FileName)
@@ -472,7 +472,7 @@ Public Class Form1
             Case Keys.Delete
                 If ListView1.SelectedItems.Count > 0 Then
                     ' Only the first selected item is uninstalled, even when several are selected.
-                    InstallCount = UnInstallApplication_One(CStr(ListView1.SelectedItems(0).Text))
+                    InstallCount = UnInstallApplication_One(ListView1.SelectedItems(0).Text)
                     Call AddListView()
                     StatusBarMsg.Text = StatusBarMsg.Text & "(" & InstallCount.ToString & " Items Uninstalled)"
                 End If
@@ -489,12 +489,12 @@ Public Class Form1
         ' The name is searched between commas, as in AddListView, so only a whole entry of either
         ' list is forced back to unchecked. Blocking the check keeps these entries out of the
         ' check-box uninstall path.
-        FoundPos = CInt(("," & Me.NgenSystemFiles).IndexOf("," & CheckTarget & ","))
+        FoundPos = ("," & Me.NgenSystemFiles).IndexOf("," & CheckTarget & ",")
         If FoundPos >= 0 Then
             e.NewValue = CheckState.Unchecked
             Exit Sub
         End If
-        FoundPos = CInt(("," & Me.NgenVBSystemFiles).IndexOf("," & CheckTarget & ","))
+        FoundPos = ("," & Me.NgenVBSystemFiles).IndexOf("," & CheckTarget & ",")
         If FoundPos >= 0 Then
             e.NewValue = CheckState.Unchecked
             Exit Sub
@@ -530,9 +530,9 @@ Public Class Form1
             Case MenuDefault.Checked
                 NGenPath = ""
             Case Menuv11.Checked
-                NGenPath = CStr(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v1.1.4322\")
+                NGenPath = Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v1.1.4322\"
             Case Menuv20.Checked
-                NGenPath = CStr(Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v2.0.50727\")
+                NGenPath = Environment.GetEnvironmentVariable("windir") & "\Microsoft.NET\Framework\v2.0.50727\"
         End Select
 
         Dim pNgen As New clsNgen(NGenPath, "")
