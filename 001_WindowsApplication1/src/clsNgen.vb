@@ -226,7 +226,7 @@ Public Class clsNgen
                 NgenInstall = False
             End If
         Else
-            MsgBox(ShareMod.oLang.GetMessage(15), 16, ".NET R-Tune")
+            MsgBox(ShareMod.oLang.GetMessage(15), MsgBoxStyle.Critical, ".NET R-Tune")
         End If
     End Function
 
@@ -338,15 +338,15 @@ Public Class clsNgen
         If ("," & NgenSystemFiles).IndexOf("," & ApplicationPath & ",") = -1 And ("," & NgenVBSystemFiles).IndexOf("," & ApplicationPath & ",") = -1 Then
             ReturnStr = CallNgen("delete", ApplicationPath)
             If ReturnStr.IndexOf("No matched entries in the cache.") <> -1 Then
-                MsgBox(ShareMod.oLang.GetMessage(17), 64, ".NET R-Tune")
+                MsgBox(ShareMod.oLang.GetMessage(17), MsgBoxStyle.Information, ".NET R-Tune")
             ElseIf ReturnStr.IndexOf("The specified assembly is not installed.") <> -1 Then
-                MsgBox(ShareMod.oLang.GetMessage(17), 64, ".NET R-Tune")
+                MsgBox(ShareMod.oLang.GetMessage(17), MsgBoxStyle.Information, ".NET R-Tune")
             Else
                 NgenUninstall = True
                 AddLog(STATUS_DEL, ApplicationPath)
             End If
         Else
-            MsgBox(ShareMod.oLang.GetMessage(18), 16, ".NET R-Tune")
+            MsgBox(ShareMod.oLang.GetMessage(18), MsgBoxStyle.Critical, ".NET R-Tune")
         End If
     End Function
 
