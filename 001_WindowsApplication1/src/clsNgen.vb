@@ -42,11 +42,11 @@ Public Class clsNgen
     ''' CLRPath is joined to "ngen.exe" with no separator, so a supplied path must end in a
     ''' backslash.
     ''' </summary>
-    Public Sub New(Optional ByVal iCLRPath As String = "", Optional ByVal sLogPath As String = "")
-        If iCLRPath = "" Then
+    Public Sub New(Optional ByVal sCLRPath As String = "", Optional ByVal sLogPath As String = "")
+        If sCLRPath = "" Then
             CLRPath = System.Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()
         Else
-            CLRPath = iCLRPath
+            CLRPath = sCLRPath
         End If
 
         If sLogPath = "" Then
